@@ -14,6 +14,7 @@ Public Class WebForm1
 
     'This call is required by the Web Form Designer.
     <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
+        Dim configurationAppSettings As System.Configuration.AppSettingsReader = New System.Configuration.AppSettingsReader
         Me.SqlSelectCommand1 = New System.Data.SqlClient.SqlCommand
         Me.conCottages = New System.Data.SqlClient.SqlConnection
         Me.SqlInsertCommand1 = New System.Data.SqlClient.SqlCommand
@@ -35,8 +36,7 @@ Public Class WebForm1
         '
         'conCottages
         '
-        Me.conCottages.ConnectionString = "workstation id=devhost.example;packet size=4096;integrated security=SSPI;data source=d"& _
-        "evhost.example;persist security info=False;initial catalog=Cottages"
+        Me.conCottages.ConnectionString = CType(configurationAppSettings.GetValue("conCottages.ConnectionString", GetType(System.String)), String)
         '
         'SqlInsertCommand1
         '
